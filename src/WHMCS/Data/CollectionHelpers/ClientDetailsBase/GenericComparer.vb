@@ -1,0 +1,61 @@
+Namespace WHMCS.Data.CollectionHelpers.ClientDetailsBase
+''' <summary>
+''' Orders two objects by one named public property, read through reflection.
+''' </summary>
+Public NotInheritable Class GenericComparer
+    Implements IGenericComparer
+
+    Private m_SortObjectType As System.Type
+    Private m_SortByName As String = ""
+    ''' <summary>
+    ''' 0 sorts ascending, and any other value sorts descending.
+    ''' </summary>
+    Private m_SortDirection As Integer = 0
+
+    Public Property SortObjectType() As System.Type Implements IGenericComparer.SortObjectType
+        Get
+            Return m_SortObjectType
+        End Get
+        Set(ByVal Value As System.Type)
+            m_SortObjectType = Value
+        End Set
+    End Property
+    Public Property SortByName() As String Implements IGenericComparer.SortByName
+        Get
+            Return m_SortByName
+        End Get
+        Set(ByVal Value As String)
+            m_SortByName = Value
+        End Set
+    End Property
+    Public Property SortDirection() As Integer Implements IGenericComparer.SortDirection
+        Get
+            Return m_SortDirection
+        End Get
+        Set(ByVal Value As Integer)
+            m_SortDirection = Value
+        End Set
+    End Property
+    Public Enum SorterDirection
+        Ascending = 0
+        Descending = 1
+    End Enum
+
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IGenericComparer.Compare
+        ' GetProperty matches the name case-sensitively and returns Nothing when there is no
+        ' match. GetValue then throws NullReferenceException.
+        Dim objectxtype As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+        ' The property's type must implement IComparable. If x holds Nothing, the CompareTo call
+        ' throws.
+        Dim xValue As IComparable = CType(objectxtype.GetValue(x, Nothing), IComparable)
+        Dim yValue As IComparable = CType(objectxtype.GetValue(y, Nothing), IComparable)
+
+        If SortDirection = SorterDirection.Ascending Then
+            Return xValue.CompareTo(yValue)
+        Else
+            ' Swapping the operands reverses the order without negating the result.
+            Return yValue.CompareTo(xValue)
+        End If
+    End Function
+End Class
+End Namespace
