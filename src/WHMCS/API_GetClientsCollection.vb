@@ -167,4 +167,11 @@ Public MustInherit Class SortableCollectionBase
     End Sub
 
 End Class
+
+Public Interface ISortable
+    Property SortByName() As String
+    Property SortDirection() As GenericComparer.SorterDirection
+    Property SortObjectType() As System.Type
+    Sub Sort()
+End Interface
 End Namespace

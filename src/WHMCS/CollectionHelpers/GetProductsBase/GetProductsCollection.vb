@@ -139,6 +139,13 @@ Namespace WHMCS.CollectionHelpers.GetProductsBase
 
 #End Region
 
+
+    Public Interface ISortable
+        Property SortByName() As String
+        Property SortDirection() As GenericComparer.SorterDirection
+        Property SortObjectType() As System.Type
+        Sub Sort()
+    End Interface
 End Namespace
 
 Namespace WHMCS
