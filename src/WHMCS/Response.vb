@@ -294,6 +294,7 @@ Public Class Response
         Dim result As XName = Ns.GetName("result")
         Dim totalResultsName As XName = Ns.GetName("totalresults")
         Dim numreturned As XName = Ns.GetName("numreturned")
+        Dim startNumberName As XName = Ns.GetName("startnumber")
         Dim products As XName = Ns.GetName("products")
         Dim clientsName As XName = Ns.GetName("clients")
         Dim client As XName = Ns.GetName("client")
@@ -318,6 +319,12 @@ Public Class Response
             ' Each count has its own Try, so a missing or non-numeric value keeps the previous
             ' number and does not stop the later reads.
             _TotalResults = CInt(xdoc.Elements(whmcsapi).Elements(totalResultsName)(0))
+        Catch ex As Exception
+            _Errors &= "," & ex.ToString
+        End Try
+
+        Try
+            _StartNumber = CInt(xdoc.Elements(whmcsapi).Elements(startNumberName)(0))
         Catch ex As Exception
             _Errors &= "," & ex.ToString
         End Try

@@ -119,7 +119,7 @@ Public Class Helpers
     ''' <remarks></remarks>
     Public Shared Function HashtableToXmlandWrapper(ByVal Hash As Hashtable) As String
         'In XML wrapper zetten
-        Return "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf & "<whmcsapi version=""5.0.3"">" & vbCrLf & Helpers.HashtableToXml(Hash)
+        Return "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf & "<whmcsapi version=""5.0.3"">" & vbCrLf & Helpers.HashtableToXml(Hash) & "</whmcsapi>"
     End Function
     ''' <summary>
     ''' zet een hash tabel waardenpaar in xml formaat

@@ -19,9 +19,10 @@ Public Class Clients
     End Sub
 
     ''' <summary>
-    ''' This constructor does not set SortObjectType, so Sort throws until a caller sets it.
+    ''' Reads one Client from each child of the reply's clients element.
     ''' </summary>
     Public Sub New(ByVal XDoc As XDocument)
+        MyBase.SortObjectType = GetType(Client)
         ' The empty namespace matches only unqualified element names.
         Dim ns As XNamespace = XNamespace.Get("")
         Dim name As XName = ns.GetName("whmcsapi")
@@ -43,9 +44,9 @@ Public Class Clients
             Return
 
         End If
-        ' Every clients element at any depth yields exactly one Client. Within it, each field
+        ' Each child of the first clients element yields one Client. Within it, each field
         ' takes the first matching descendant.
-        For Each Item As XElement In _xDoc.Descendants(name_Clients)
+        For Each Item As XElement In Me._xDoc.Elements(name).Elements(name_Clients)(0).Elements
 
             Dim Client As New Client
             With Client
@@ -58,9 +59,7 @@ Public Class Clients
                 ' machine's settings. Empty text throws.
                 .DateCreated = CDate(Item.Descendants(name_DateCreated).Value.ToString)
                 .GroupID = CInt(Item.Descendants(name_GroupID).Value.ToString)
-                ' Enum.Parse is case-sensitive here and throws ArgumentException on unknown text,
-                ' unlike GetStatus below.
-                .Status = CType([Enum].Parse(GetType(API.StatusTypes), Item.Descendants(name_Status).Value.ToString), API.StatusTypes)
+                .Status = GetStatus(Item.Descendants(name_Status).Value.ToString)
 
             End With
             Me.List.Add(Client)
