@@ -31,7 +31,6 @@ Public Class StandInServer
     Public Sub New(port As Integer, username As String, password As String, Optional dataFile As String = "",
                    Optional httpUsername As String = "", Optional httpPassword As String = "")
         _listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
-        If httpUsername <> "" Then _listener.AuthenticationSchemes = AuthenticationSchemes.Basic
         _username = username
         _password = password
         _httpUsername = httpUsername
@@ -67,14 +66,6 @@ Public Class StandInServer
     End Sub
 
     Private Sub Handle(context As HttpListenerContext)
-        If _httpUsername <> "" Then
-            Dim identity = TryCast(context.User?.Identity, HttpListenerBasicIdentity)
-            If identity Is Nothing OrElse identity.Name <> _httpUsername OrElse identity.Password <> _httpPassword Then
-                context.Response.StatusCode = 401
-                context.Response.Close()
-                Return
-            End If
-        End If
         Dim fields As New Dictionary(Of String, String)
         Using reader As New StreamReader(context.Request.InputStream)
             For Each pair In reader.ReadToEnd().Split("&"c, StringSplitOptions.RemoveEmptyEntries)
@@ -82,6 +73,13 @@ Public Class StandInServer
                 fields(WebUtility.UrlDecode(parts(0))) = If(parts.Length > 1, WebUtility.UrlDecode(parts(1)), "")
             Next
         End Using
+        If _httpUsername <> "" AndAlso context.Request.Headers("Authorization") <>
+                "Basic " & Convert.ToBase64String(Encoding.UTF8.GetBytes(_httpUsername & ":" & _httpPassword)) Then
+            context.Response.StatusCode = 401
+            context.Response.AddHeader("WWW-Authenticate", "Basic realm=""WHMCS stand-in""")
+            context.Response.Close()
+            Return
+        End If
         Dim body = Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?>" & Answer(fields).ToString(SaveOptions.DisableFormatting))
         context.Response.ContentType = "text/xml; charset=utf-8"
         context.Response.OutputStream.Write(body, 0, body.Length)
