@@ -9,22 +9,25 @@ Public Class HelperTests
 
     <Fact>
     Public Sub ParseXmlNestsAndListsRepeatedElements()
-        Dim h = Norvelin.Xml.Helpers.ParseXml("<r><a>1</a><b><c>x</c></b><item><id>1</id></item><item><id>2</id></item></r>")
+        Dim h = Norvelin.Xml.Helpers.ParseXml("<r><a>1</a><b><c>x</c></b><item><id>1</id></item><item><id>2</id></item><item>3</item></r>")
         Assert.Equal("1", CStr(h("a")))
         Assert.Equal("x", CStr(DirectCast(h("b"), Hashtable)("c")))
         Dim items = DirectCast(h("item"), List(Of Hashtable))
-        Assert.Equal(New Object() {"1", "2"}, {items(0)("id"), items(1)("id")})
+        Assert.Equal(New Object() {"1", "2", "3"}, {items(0)("id"), items(1)("id"), items(2)("#text")})
     End Sub
 
     <Fact>
     Public Sub WrapperOutputParsesBack()
-        Dim inner As New Hashtable From {{"id", "4"}, {"email", "d@d.test"}}
-        Dim source As New Hashtable From {{"action", "getclients"}, {"result", "success"}, {"client", inner}}
+        Dim inner As New Hashtable From {{"id", "4"}, {"email", "d@d.test"}, {"notes", "{0} & <b>"}}
+        Dim items As New List(Of Hashtable) From {New Hashtable From {{"id", "5"}}, New Hashtable From {{"id", "6"}}}
+        Dim source As New Hashtable From {{"action", "getclients"}, {"result", "success"}, {"client", inner}, {"item", items}}
         Dim back = Norvelin.Xml.Helpers.ParseXml(Norvelin.Xml.Helpers.HashtableToXmlandWrapper(source))
         Assert.Equal("getclients", CStr(back("action")))
         Assert.Equal("success", CStr(back("result")))
         Dim client = DirectCast(back("client"), Hashtable)
-        Assert.Equal(New Object() {"4", "d@d.test"}, {client("id"), client("email")})
+        Assert.Equal(New Object() {"4", "d@d.test", "{0} & <b>"}, {client("id"), client("email"), client("notes")})
+        Dim repeated = DirectCast(back("item"), List(Of Hashtable))
+        Assert.Equal(New Object() {"5", "6"}, {repeated(0)("id"), repeated(1)("id")})
     End Sub
 
     <Fact>

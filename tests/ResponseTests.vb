@@ -54,7 +54,14 @@ Public Class ResponseTests
             "<overideduenotices></overideduenotices><language></language><lastlogin>No Login</lastlogin><billingcid>0</billingcid>" &
             "<currency_code>EUR</currency_code><cctype></cctype><cclastfour>0042</cclastfour><separateinvoices></separateinvoices>" &
             "<disableautocc></disableautocc>"
-        Dim r = Parse("<action>getclientsdetails</action><result>success</result><client>" & fields & "</client>")
+        Dim culture = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("nl-NL")
+        Dim r As Response
+        Try
+            r = Parse("<action>getclientsdetails</action><result>success</result><client>" & fields & "</client>")
+        Finally
+            Globalization.CultureInfo.CurrentCulture = culture
+        End Try
 
         Dim d = r.ClientDetails
         Assert.Equal(9, d.Id)
@@ -71,7 +78,8 @@ Public Class ResponseTests
         Assert.False(blank.Success)
         Assert.Contains("Xml Is Empty", blank.Errors)
 
-        Assert.ThrowsAny(Of System.Xml.XmlException)(Sub() blank.Xml = "<whmcsapi><result>")
+        blank.Xml = "<whmcsapi><result>"
+        Assert.Contains("XmlException", blank.Errors)
 
         Dim failed = Parse("<action>getclients</action><result>error</result><message>Authentication Failed</message>")
         Assert.False(failed.Success)

@@ -24,6 +24,17 @@ Public Class SortingTests
     End Sub
 
     <Fact>
+    Public Sub SortsItemsWhoseValueIsNothing()
+        Dim list = Invoices(1, 2, 3)
+        list(0).Status = "Unpaid"
+        list(1).Status = Nothing
+        list(2).Status = "Paid"
+        list.SortByName = "Status"
+        list.Sort()
+        Assert.Equal({Nothing, "Paid", "Unpaid"}, {list(0).Status, list(1).Status, list(2).Status})
+    End Sub
+
+    <Fact>
     Public Sub SortWithoutSortByNameThrows()
         Dim ex = Assert.Throws(Of Exception)(Sub() Invoices(2, 1).Sort())
         Assert.Equal("First Set SortByName", ex.Message)

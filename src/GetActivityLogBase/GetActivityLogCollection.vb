@@ -54,7 +54,7 @@ Namespace GetActivityLogBase
 
         ''' <summary>
         ''' Property lookup by name is case-sensitive and public-only. An unknown name throws here.
-        ''' The values must implement IComparable, and a Nothing on the left of CompareTo throws.
+        ''' The values must implement IComparable; Nothing compares below any value.
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer _
                 Implements IGenericComparer.Compare
@@ -65,10 +65,10 @@ Namespace GetActivityLogBase
             val1 = CType(objPropertyInfo.GetValue(x, Nothing), IComparable)
             val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
             If SortDirection = SorterDirection.Ascending Then
-                Return val1.CompareTo(val2)
+                Return Comparer.Default.Compare(val1, val2)
             Else
                 ' Swapping the operands reverses the order without negating the result.
-                Return val2.CompareTo(val1)
+                Return Comparer.Default.Compare(val2, val1)
             End If
         End Function
 

@@ -112,13 +112,12 @@ Namespace GetInvoicesBase
 
             'If SortDirection = 0 then ascending. Else descending.
             If SortDirection = 0 Then
-                ' If x's value is Nothing this call fails. When sorting descending, y's value must
-                ' be non-Nothing instead.
-                Return Order1.CompareTo(Order2)
+                ' Nothing compares below any value.
+                Return Comparer.Default.Compare(Order1, Order2)
             Else
                 ' Swapping the operands reverses the order without negating the result, so an
                 ' Integer.MinValue result cannot overflow.
-                Return Order2.CompareTo(Order1)
+                Return Comparer.Default.Compare(Order2, Order1)
             End If
 
         End Function

@@ -84,6 +84,8 @@ Public Class API
         Dim reader As New StreamReader(request.GetResponse().GetResponseStream())
         ' Read the content.
         Dim responseFromServer As String = reader.ReadToEnd()
+        ' Closing the reader closes the response stream and frees the connection.
+        reader.Close()
         Dim FinalResponse As New Response
 
         FinalResponse.Xml = responseFromServer

@@ -70,8 +70,8 @@ Public Class APIHelperUtils
         ArrayData = ArrayData & "a:" & intLength & ":{"
 
         For intCount As Integer = 0 To nvCol.Count - 1
-            ' Numeric keys are written as integer keys, without a length.
-            If IsNumeric(nvCol.Keys.Item(intCount).ToString()) Then
+            ' Whole-number keys are written as integer keys, without a length.
+            If Long.TryParse(nvCol.Keys.Item(intCount).ToString(), Globalization.NumberStyles.AllowLeadingSign, Globalization.CultureInfo.InvariantCulture, Nothing) Then
                 ArrayData = ArrayData & "i:" & nvCol.Keys.Item(intCount).ToString() & ";"
             Else
                 ArrayData = ArrayData & "s:" & nvCol.Keys.Item(intCount).Length.ToString() & ":""" & nvCol.Keys.Item(intCount).ToString() & """;"

@@ -87,8 +87,8 @@ Public NotInheritable Class GenericComparer
 
     ''' <summary>
     ''' Looks the property up by name on every call. The name is case-sensitive and must be a public
-    ''' property. An unknown name, a Nothing value on the left or a value that is not IComparable
-    ''' makes ArrayList.Sort throw InvalidOperationException.
+    ''' property; Nothing compares below any value. An unknown name or a value that is not
+    ''' IComparable makes ArrayList.Sort throw InvalidOperationException.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim a, b As IComparable
@@ -98,9 +98,9 @@ Public NotInheritable Class GenericComparer
         ' Only 0 sorts ascending; any other value reverses the comparison. For Currency 3 against
         ' 7, direction 0 gives a negative result and 1 gives a positive one.
         If SortDirection = 0 Then
-            Return a.CompareTo(b)
+            Return Comparer.Default.Compare(a, b)
         Else
-            Return b.CompareTo(a)
+            Return Comparer.Default.Compare(b, a)
         End If
     End Function
 

@@ -86,8 +86,8 @@ Public NotInheritable Class GenericComparer
 
     ''' <summary>
     ''' The property is found by reflection each time, so SortByName must match a public property
-    ''' exactly, e.g. "LimitNum". A missing property, a Nothing value or a type without IComparable
-    ''' surfaces from ArrayList.Sort as InvalidOperationException.
+    ''' exactly, e.g. "LimitNum". Nothing compares below any value. A missing property or a type
+    ''' without IComparable surfaces from ArrayList.Sort as InvalidOperationException.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim a, b As IComparable
@@ -97,9 +97,9 @@ Public NotInheritable Class GenericComparer
         ' Zero means ascending; every other value, not only 1, gives descending. LimitStart 10
         ' against 20 returns a negative number when ascending and a positive one when descending.
         If SortDirection = 0 Then
-            Return a.CompareTo(b)
+            Return Comparer.Default.Compare(a, b)
         Else
-            Return b.CompareTo(a)
+            Return Comparer.Default.Compare(b, a)
         End If
     End Function
 

@@ -88,9 +88,9 @@ Public NotInheritable Class GenericComparer
     End Property
 
     ''' <summary>
-    ''' SortByName must name a public property exactly, e.g. "ClientId". A wrong name, a Nothing
-    ''' value on the left or a value that is not IComparable comes back from ArrayList.Sort as
-    ''' InvalidOperationException.
+    ''' SortByName must name a public property exactly, e.g. "ClientId". Nothing compares below
+    ''' any value. A wrong name or a value that is not IComparable comes back from ArrayList.Sort
+    ''' as InvalidOperationException.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim a, b As IComparable
@@ -100,9 +100,9 @@ Public NotInheritable Class GenericComparer
         ' ClientId 5 against 2 gives a positive result with direction 0 and a negative one with
         ' any other direction value.
         If SortDirection = 0 Then
-            Return a.CompareTo(b)
+            Return Comparer.Default.Compare(a, b)
         Else
-            Return b.CompareTo(a)
+            Return Comparer.Default.Compare(b, a)
         End If
     End Function
 

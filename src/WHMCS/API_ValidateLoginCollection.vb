@@ -94,13 +94,13 @@ Public NotInheritable Class GenericComparer
         Dim c As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
         a = CType(c.GetValue(x, Nothing), IComparable)
         b = CType(c.GetValue(y, Nothing), IComparable)
-        ' Direction 0 keeps CompareTo as it is; any other value swaps the operands. Comparing
+        ' Direction 0 keeps the comparison as it is; any other value swaps the operands. Comparing
         ' Email "a" against "b" gives a negative result when ascending and a positive one when
         ' descending.
         If SortDirection = 0 Then
-            Return a.CompareTo(b)
+            Return Comparer.Default.Compare(a, b)
         Else
-            Return b.CompareTo(a)
+            Return Comparer.Default.Compare(b, a)
         End If
     End Function
 

@@ -298,14 +298,22 @@ Public Class Response
         Dim products As XName = Ns.GetName("products")
         Dim clientsName As XName = Ns.GetName("clients")
         Dim client As XName = Ns.GetName("client")
+        ' A new reply drops the clients and client details read from an earlier one.
+        _Clients = Nothing
+        _ClientDetails = Nothing
         ' A blank or whitespace-only reply is recorded in Errors and no field is read.
         If Me.Xml.Trim = Nothing Then
             _Errors &= ",Xml Is Empty"
             Return
         End If
-        ' The parse sits outside the Try blocks, so malformed XML is raised out of the Xml setter
-        ' and is not added to Errors.
-        Dim xdoc As XDocument = XDocument.Parse(Me.Xml)
+        ' Malformed XML is added to Errors and no field is read.
+        Dim xdoc As XDocument
+        Try
+            xdoc = XDocument.Parse(Me.Xml)
+        Catch ex As Exception
+            _Errors &= "," & ex.ToString
+            Return
+        End Try
 
         Try
             _Action = CStr(xdoc.Elements(whmcsapi).Elements(actionName)(0))
@@ -351,8 +359,7 @@ Public Class Response
 
         Try
             ' This counts the children of the first clients element. With zero children, Clients
-            ' keeps whatever value it had before. Data.Clients receives the whole document, not
-            ' just this element.
+            ' stays Nothing. Data.Clients receives the whole document, not just this element.
             Dim i As Integer = xdoc.Elements(whmcsapi).Elements(clientsName)(0).Elements().Count
             _Message = "Clients Count: " & i.ToString
             'Gooi de client element naar de Data.Clients serializer

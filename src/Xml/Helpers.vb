@@ -35,7 +35,8 @@ Public Class Helpers
         ' Each child's name is a key. A single text child gives its string value, and an element
         ' with no children gives Nothing. For example <a><b>1</b><c><d>x</d></c></a> gives {b:"1",
         ' c:{d:"x"}}. A repeated key whose first value is a Hashtable becomes a List(Of
-        ' Hashtable). If the first value is a string, later duplicates are dropped.
+        ' Hashtable), where a later text-only occurrence is added as {#text:"..."}. If the first
+        ' value is a string, later duplicates are dropped.
         Dim h As New Hashtable
         'Nodes in een variabele zetten
         Dim xnode As XmlNode
@@ -81,6 +82,7 @@ Public Class Helpers
             End If
             'Is de key al eerder uitgelezen?
             If h.ContainsKey(key) Then
+                If TypeOf value Is String Then value = ToHashtable(xnode)
                 'Ja, haal de lijst naar voren
                 If TypeOf (h(key)) Is List(Of Hashtable) Then
                     'Pak de lijst uit af
@@ -129,8 +131,7 @@ Public Class Helpers
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function HashtableToXml(ByVal Hash As Hashtable) As String
-        ' Keys and values are placed into the markup without escaping, so text containing < or &
-        ' must already be valid XML.
+        ' Values are escaped; keys are written as element names as they are.
         Dim Result As String = ""
         ' Declared as Object, so Key and Value on each DictionaryEntry are late bound; this relies
         ' on Option Strict Off.
@@ -139,8 +140,17 @@ Public Class Helpers
         For Each me1 In Hash
             If TypeOf (me1.Value) Is Hashtable Then
                 'recursive call
-                Result &= String.Format("<{0}>" & Helpers.HashtableToXml(CType(me1.Value, Hashtable)) & "</{0}>", me1.Key, me1.Value) & vbCrLf
+                Result &= String.Format("<{0}>{1}</{0}>", me1.Key, Helpers.HashtableToXml(CType(me1.Value, Hashtable))) & vbCrLf
                 Continue For
+            ElseIf TypeOf (me1.Value) Is List(Of Hashtable) Then
+                ' A repeated element is written once per table in the list.
+                For Each item As Hashtable In me1.Value
+                    Result &= String.Format("<{0}>{1}</{0}>", me1.Key, Helpers.HashtableToXml(If(item, New Hashtable))) & vbCrLf
+                Next
+            ElseIf me1.Key = "#text" Then
+                Result &= System.Security.SecurityElement.Escape(Convert.ToString(me1.Value))
+            ElseIf me1.Key = "#comment" Then
+                Result &= String.Format("<!--{0}-->", me1.Value)
             ElseIf me1.Key = "#cdata-section" Then
                 'Voeg de #cdata muss
                 Result &= String.Format("<![CDATA[{0}]]>", me1.Value) & vbCrLf
@@ -149,7 +159,7 @@ Public Class Helpers
                 Continue For
             Else
                 'Voeg een ongelooflijk naar xml-te-schrijven-genot toe
-                Result &= String.Format("<{0}>{1}</{0}>", me1.Key, me1.Value) & vbCrLf
+                Result &= String.Format("<{0}>{1}</{0}>", me1.Key, System.Security.SecurityElement.Escape(Convert.ToString(me1.Value))) & vbCrLf
             End If
         Next
         Return Result

@@ -511,9 +511,9 @@ Namespace WHMCS.Data
                 ' exactly, including case. Unknown text throws ArgumentException. A numeric string
                 ' parses to that number even when no member has it.
                 Me.Status = CType([Enum].Parse(GetType(API.StatusTypes), Item.Descendants(name_Status).Value.ToString), API.StatusTypes)
-                ' Convert.ToDecimal reads with the current culture. Where "." is the group
-                ' separator, "12.50" parses as 1250. Empty text throws FormatException.
-                Me.Credit = Convert.ToDecimal(Item.Descendants(name_Credit).Value.ToString)
+                ' The reply writes the credit with "." as the decimal separator, whatever the
+                ' machine's culture. Empty text throws FormatException.
+                Me.Credit = Convert.ToDecimal(Item.Descendants(name_Credit).Value.ToString, Globalization.CultureInfo.InvariantCulture)
                 Me.TaxExempt = Item.Descendants(name_TaxExempt).Value.ToString
                 Me.LateFeeOveride = Item.Descendants(name_LateFeeOveride).Value.ToString
                 Me.OverideDueNotices = Item.Descendants(name_OverideDueNotices).Value.ToString

@@ -56,7 +56,7 @@ Namespace WHMCS.CollectionHelpers.DecryptPasswordBase
         ''' Reads the SortByName property from both objects by reflection and compares the values.
         ''' The lookup is case-sensitive and finds public properties only. An unknown name leaves
         ''' objPropertyInfo as Nothing and the call throws. The values must implement IComparable,
-        ''' and a Nothing value on the left of CompareTo throws.
+        ''' and Nothing compares below any value.
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer _
                 Implements IGenericComparer.Compare
@@ -67,10 +67,10 @@ Namespace WHMCS.CollectionHelpers.DecryptPasswordBase
             val1 = CType(objPropertyInfo.GetValue(x, Nothing), IComparable)
             val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
             If SortDirection = SorterDirection.Ascending Then
-                Return val1.CompareTo(val2)
+                Return Comparer.Default.Compare(val1, val2)
             Else
                 ' Swapping the operands reverses the order without negating the result.
-                Return val2.CompareTo(val1)
+                Return Comparer.Default.Compare(val2, val1)
             End If
         End Function
 

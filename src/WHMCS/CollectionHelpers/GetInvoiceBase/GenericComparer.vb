@@ -115,14 +115,13 @@ Namespace WHMCS.CollectionHelpers.GetInvoiceBase
 
             'Mostly because I hate negative logic; if SortDirection = 0 then ascending. Else descending.
             If SortDirection = 0 Then
-                ' If x's value is Nothing this call fails. When sorting descending, y's value must
-                ' be non-Nothing instead.
-                Return Order1.CompareTo(Order2)
+                ' Nothing compares below any value.
+                Return Comparer.Default.Compare(Order1, Order2)
             Else
                 ' Swapping the operands reverses the order without negating the result, so an
                 ' Integer.MinValue result cannot overflow. Values 3 and 5 give a negative result
                 ' ascending and a positive one descending.
-                Return Order2.CompareTo(Order1)
+                Return Comparer.Default.Compare(Order2, Order1)
             End If
 
         End Function

@@ -106,9 +106,9 @@ Namespace WHMCS.CollectionHelpers.ResponseBase
 
             'Mostly because I hate negative logic; if SortDirection = 0 then ascending. Else descending.
             If SortDirection = 0 Then
-                Return Order1.CompareTo(Order2)
+                Return Comparer.Default.Compare(Order1, Order2)
             Else
-                Return Order2.CompareTo(Order1)
+                Return Comparer.Default.Compare(Order2, Order1)
             End If
 
         End Function

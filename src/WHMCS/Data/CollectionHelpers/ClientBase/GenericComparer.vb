@@ -45,16 +45,15 @@ Public NotInheritable Class GenericComparer
         ' GetProperty matches the name case-sensitively and returns Nothing when there is no
         ' match. GetValue then throws NullReferenceException.
         Dim objectxtype As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
-        ' The property's type must implement IComparable. If x holds Nothing, the CompareTo call
-        ' throws.
+        ' The property's type must implement IComparable. Nothing compares below any value.
         Dim xValue As IComparable = CType(objectxtype.GetValue(x, Nothing), IComparable)
         Dim yValue As IComparable = CType(objectxtype.GetValue(y, Nothing), IComparable)
 
         If SortDirection = SorterDirection.Ascending Then
-            Return xValue.CompareTo(yValue)
+            Return Comparer.Default.Compare(xValue, yValue)
         Else
             ' Swapping the operands reverses the order without negating the result.
-            Return yValue.CompareTo(xValue)
+            Return Comparer.Default.Compare(yValue, xValue)
         End If
     End Function
 End Class
