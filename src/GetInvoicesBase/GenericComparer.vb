@@ -103,12 +103,12 @@ Namespace GetInvoicesBase
             Dim Order2 As System.IComparable
 
             'Get the executing property info for the supplied type
-            Dim ReterievePropertyInfo As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+            Dim objPropertyInfo As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
 
             ' Both values must implement IComparable, and x and y must be instances of
             ' SortObjectType, or GetValue and the cast throw.
-            Order1 = CType(ReterievePropertyInfo.GetValue(x, Nothing), System.IComparable)
-            Order2 = CType(ReterievePropertyInfo.GetValue(y, Nothing), System.IComparable)
+            Order1 = CType(objPropertyInfo.GetValue(x, Nothing), System.IComparable)
+            Order2 = CType(objPropertyInfo.GetValue(y, Nothing), System.IComparable)
 
             'If SortDirection = 0 then ascending. Else descending.
             If SortDirection = 0 Then

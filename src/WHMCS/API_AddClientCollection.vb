@@ -91,16 +91,16 @@ Public NotInheritable Class GenericComparer
     ''' IComparable makes ArrayList.Sort throw InvalidOperationException.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
-        Dim a, b As IComparable
-        Dim c As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
-        a = CType(c.GetValue(x, Nothing), IComparable)
-        b = CType(c.GetValue(y, Nothing), IComparable)
+        Dim val1, val2 As IComparable
+        Dim objPropertyInfo As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+        val1 = CType(objPropertyInfo.GetValue(x, Nothing), IComparable)
+        val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
         ' Only 0 sorts ascending; any other value reverses the comparison. For Currency 3 against
         ' 7, direction 0 gives a negative result and 1 gives a positive one.
         If SortDirection = 0 Then
-            Return Comparer.Default.Compare(a, b)
+            Return Comparer.Default.Compare(val1, val2)
         Else
-            Return Comparer.Default.Compare(b, a)
+            Return Comparer.Default.Compare(val2, val1)
         End If
     End Function
 
@@ -160,11 +160,11 @@ Public MustInherit Class SortableCollectionBase
         If m_SortObjectType Is Nothing Then
             Throw New Exception("First Set theSortObjectType")
         End If
-        Dim a As IGenericComparer = New GenericComparer()
-        a.SortObjectType = m_SortObjectType
-        a.SortByName = m_SortByName
-        a.SortDirection = CInt(m_SortDirection)
-        InnerList.Sort(a)
+        Dim cmpr As IGenericComparer = New GenericComparer()
+        cmpr.SortObjectType = m_SortObjectType
+        cmpr.SortByName = m_SortByName
+        cmpr.SortDirection = CInt(m_SortDirection)
+        InnerList.Sort(cmpr)
     End Sub
 
 End Class

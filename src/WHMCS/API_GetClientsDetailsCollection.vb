@@ -93,16 +93,16 @@ Public NotInheritable Class GenericComparer
     ''' as InvalidOperationException.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
-        Dim a, b As IComparable
-        Dim c As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
-        a = CType(c.GetValue(x, Nothing), IComparable)
-        b = CType(c.GetValue(y, Nothing), IComparable)
+        Dim val1, val2 As IComparable
+        Dim objPropertyInfo As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+        val1 = CType(objPropertyInfo.GetValue(x, Nothing), IComparable)
+        val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
         ' ClientId 5 against 2 gives a positive result with direction 0 and a negative one with
         ' any other direction value.
         If SortDirection = 0 Then
-            Return Comparer.Default.Compare(a, b)
+            Return Comparer.Default.Compare(val1, val2)
         Else
-            Return Comparer.Default.Compare(b, a)
+            Return Comparer.Default.Compare(val2, val1)
         End If
     End Function
 
@@ -162,11 +162,11 @@ Public MustInherit Class SortableCollectionBase
         If m_SortObjectType Is Nothing Then
             Throw New Exception("First Set theSortObjectType")
         End If
-        Dim a As IGenericComparer = New GenericComparer()
-        a.SortObjectType = m_SortObjectType
-        a.SortByName = m_SortByName
-        a.SortDirection = CInt(m_SortDirection)
-        InnerList.Sort(a)
+        Dim cmpr As IGenericComparer = New GenericComparer()
+        cmpr.SortObjectType = m_SortObjectType
+        cmpr.SortByName = m_SortByName
+        cmpr.SortDirection = CInt(m_SortDirection)
+        InnerList.Sort(cmpr)
     End Sub
 
 End Class

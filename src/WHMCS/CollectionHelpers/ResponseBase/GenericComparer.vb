@@ -98,11 +98,11 @@ Namespace WHMCS.CollectionHelpers.ResponseBase
             Dim Order2 As System.IComparable
 
             'Get the executing property info for the supplied type
-            Dim ReterievePropertyInfo As PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+            Dim objPropertyInfo As PropertyInfo = SortObjectType.GetProperty(m_SortByName)
 
             'Can stop coding here as GenericComparer will handle ordering any orders
-            Order1 = CType(ReterievePropertyInfo.GetValue(x, Nothing), System.IComparable)
-            Order2 = CType(ReterievePropertyInfo.GetValue(y, Nothing), System.IComparable)
+            Order1 = CType(objPropertyInfo.GetValue(x, Nothing), System.IComparable)
+            Order2 = CType(objPropertyInfo.GetValue(y, Nothing), System.IComparable)
 
             'Mostly because I hate negative logic; if SortDirection = 0 then ascending. Else descending.
             If SortDirection = 0 Then

@@ -44,10 +44,10 @@ Public NotInheritable Class GenericComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IGenericComparer.Compare
         ' GetProperty matches the name case-sensitively and returns Nothing when there is no
         ' match. GetValue then throws NullReferenceException.
-        Dim objectxtype As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
+        Dim objPropertyInfo As System.Reflection.PropertyInfo = SortObjectType.GetProperty(m_SortByName)
         ' The property's type must implement IComparable. Nothing compares below any value.
-        Dim xValue As IComparable = CType(objectxtype.GetValue(x, Nothing), IComparable)
-        Dim yValue As IComparable = CType(objectxtype.GetValue(y, Nothing), IComparable)
+        Dim xValue As IComparable = CType(objPropertyInfo.GetValue(x, Nothing), IComparable)
+        Dim yValue As IComparable = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
 
         If SortDirection = SorterDirection.Ascending Then
             Return Comparer.Default.Compare(xValue, yValue)
