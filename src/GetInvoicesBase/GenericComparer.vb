@@ -111,7 +111,7 @@ Namespace GetInvoicesBase
             Order2 = CType(objPropertyInfo.GetValue(y, Nothing), System.IComparable)
 
             'If SortDirection = 0 then ascending. Else descending.
-            If SortDirection = 0 Then
+            If SortDirection = SorterDirection.Ascending Then
                 ' Nothing compares below any value.
                 Return Comparer.Default.Compare(Order1, Order2)
             Else

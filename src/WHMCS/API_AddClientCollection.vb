@@ -97,7 +97,7 @@ Public NotInheritable Class GenericComparer
         val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
         ' Only 0 sorts ascending; any other value reverses the comparison. For Currency 3 against
         ' 7, direction 0 gives a negative result and 1 gives a positive one.
-        If SortDirection = 0 Then
+        If SortDirection = SorterDirection.Ascending Then
             Return Comparer.Default.Compare(val1, val2)
         Else
             Return Comparer.Default.Compare(val2, val1)

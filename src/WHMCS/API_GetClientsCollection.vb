@@ -96,7 +96,7 @@ Public NotInheritable Class GenericComparer
         val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
         ' Zero means ascending; every other value, not only 1, gives descending. LimitStart 10
         ' against 20 returns a negative number when ascending and a positive one when descending.
-        If SortDirection = 0 Then
+        If SortDirection = SorterDirection.Ascending Then
             Return Comparer.Default.Compare(val1, val2)
         Else
             Return Comparer.Default.Compare(val2, val1)

@@ -99,7 +99,7 @@ Public NotInheritable Class GenericComparer
         val2 = CType(objPropertyInfo.GetValue(y, Nothing), IComparable)
         ' ClientId 5 against 2 gives a positive result with direction 0 and a negative one with
         ' any other direction value.
-        If SortDirection = 0 Then
+        If SortDirection = SorterDirection.Ascending Then
             Return Comparer.Default.Compare(val1, val2)
         Else
             Return Comparer.Default.Compare(val2, val1)

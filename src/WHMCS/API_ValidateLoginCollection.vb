@@ -97,7 +97,7 @@ Public NotInheritable Class GenericComparer
         ' Direction 0 keeps the comparison as it is; any other value swaps the operands. Comparing
         ' Email "a" against "b" gives a negative result when ascending and a positive one when
         ' descending.
-        If SortDirection = 0 Then
+        If SortDirection = SorterDirection.Ascending Then
             Return Comparer.Default.Compare(val1, val2)
         Else
             Return Comparer.Default.Compare(val2, val1)

@@ -114,7 +114,7 @@ Namespace WHMCS.CollectionHelpers.GetInvoiceBase
             Order2 = CType(objPropertyInfo.GetValue(y, Nothing), System.IComparable)
 
             'Mostly because I hate negative logic; if SortDirection = 0 then ascending. Else descending.
-            If SortDirection = 0 Then
+            If SortDirection = SorterDirection.Ascending Then
                 ' Nothing compares below any value.
                 Return Comparer.Default.Compare(Order1, Order2)
             Else

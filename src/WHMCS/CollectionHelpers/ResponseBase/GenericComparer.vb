@@ -105,7 +105,7 @@ Namespace WHMCS.CollectionHelpers.ResponseBase
             Order2 = CType(objPropertyInfo.GetValue(y, Nothing), System.IComparable)
 
             'Mostly because I hate negative logic; if SortDirection = 0 then ascending. Else descending.
-            If SortDirection = 0 Then
+            If SortDirection = SorterDirection.Ascending Then
                 Return Comparer.Default.Compare(Order1, Order2)
             Else
                 Return Comparer.Default.Compare(Order2, Order1)
