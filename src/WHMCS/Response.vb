@@ -235,12 +235,12 @@ Public Class Response
 
 #Region " RETURNED VARIABLES "
     ''' <summary>
-    ''' De opgesommeerde waardeparen (COUNTRIES) welke tijdens het deserialiseren van het bericht worden ingevuld
+    ''' De opgesommeerde waardeparen welke tijdens het deserialiseren van het bericht worden ingevuld
     ''' </summary>
     ''' <remarks></remarks>
     Private _ReturnedVariables As Hashtable = Nothing
     ''' <summary>
-    ''' De opgesommeerde waardeparen (COUNTRIES) welke tijdens het deserialiseren van het bericht worden ingevuld
+    ''' De opgesommeerde waardeparen welke tijdens het deserialiseren van het bericht worden ingevuld
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>

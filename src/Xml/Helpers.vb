@@ -44,10 +44,10 @@ Public Class Helpers
         Dim key As String
         'Value
         Dim value As Object
-        'De lijst met de countries als lijst maken
+        'De lijst met de herhaalde nodes
         Dim NodeList As List(Of Hashtable)
-        'Country
-        Dim CountryNode As Hashtable
+        'Eerste node
+        Dim FirstNode As Hashtable
         'Schoon lijstbestand
         Dim NewNodeList As List(Of Hashtable)
 
@@ -95,9 +95,9 @@ Public Class Helpers
                     'Maak een lijst aan
                     NewNodeList = New List(Of Hashtable)
                     'Plaats de Hesh in de lijst
-                    CountryNode = DirectCast(h(key), Hashtable)
+                    FirstNode = DirectCast(h(key), Hashtable)
                     'Add de eerste waarde
-                    NewNodeList.Add(CountryNode)
+                    NewNodeList.Add(FirstNode)
                     'Add de nieuwe
                     NewNodeList.Add(value)
                     'Pas de waarde nogmaals toe
@@ -135,31 +135,31 @@ Public Class Helpers
         Dim Result As String = ""
         ' Declared as Object, so Key and Value on each DictionaryEntry are late bound; this relies
         ' on Option Strict Off.
-        Dim me1 As Object
+        Dim entry As Object
         'Roep de entries op uit de hashtable
-        For Each me1 In Hash
-            If TypeOf (me1.Value) Is Hashtable Then
+        For Each entry In Hash
+            If TypeOf (entry.Value) Is Hashtable Then
                 'recursive call
-                Result &= String.Format("<{0}>{1}</{0}>", me1.Key, Helpers.HashtableToXml(CType(me1.Value, Hashtable))) & vbCrLf
+                Result &= String.Format("<{0}>{1}</{0}>", entry.Key, Helpers.HashtableToXml(CType(entry.Value, Hashtable))) & vbCrLf
                 Continue For
-            ElseIf TypeOf (me1.Value) Is List(Of Hashtable) Then
+            ElseIf TypeOf (entry.Value) Is List(Of Hashtable) Then
                 ' A repeated element is written once per table in the list.
-                For Each item As Hashtable In me1.Value
-                    Result &= String.Format("<{0}>{1}</{0}>", me1.Key, Helpers.HashtableToXml(If(item, New Hashtable))) & vbCrLf
+                For Each item As Hashtable In entry.Value
+                    Result &= String.Format("<{0}>{1}</{0}>", entry.Key, Helpers.HashtableToXml(If(item, New Hashtable))) & vbCrLf
                 Next
-            ElseIf me1.Key = "#text" Then
-                Result &= System.Security.SecurityElement.Escape(Convert.ToString(me1.Value))
-            ElseIf me1.Key = "#comment" Then
-                Result &= String.Format("<!--{0}-->", me1.Value)
-            ElseIf me1.Key = "#cdata-section" Then
+            ElseIf entry.Key = "#text" Then
+                Result &= System.Security.SecurityElement.Escape(Convert.ToString(entry.Value))
+            ElseIf entry.Key = "#comment" Then
+                Result &= String.Format("<!--{0}-->", entry.Value)
+            ElseIf entry.Key = "#cdata-section" Then
                 'Voeg de #cdata muss
-                Result &= String.Format("<![CDATA[{0}]]>", me1.Value) & vbCrLf
+                Result &= String.Format("<![CDATA[{0}]]>", entry.Value) & vbCrLf
                 ' The #cdata-section key that ToHashtable creates for a CDATA-only element is
                 ' written back as a CDATA block, not as an element.
                 Continue For
             Else
                 'Voeg een ongelooflijk naar xml-te-schrijven-genot toe
-                Result &= String.Format("<{0}>{1}</{0}>", me1.Key, System.Security.SecurityElement.Escape(Convert.ToString(me1.Value))) & vbCrLf
+                Result &= String.Format("<{0}>{1}</{0}>", entry.Key, System.Security.SecurityElement.Escape(Convert.ToString(entry.Value))) & vbCrLf
             End If
         Next
         Return Result
