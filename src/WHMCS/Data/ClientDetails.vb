@@ -435,7 +435,7 @@ Namespace WHMCS.Data
             ' a default namespace, nothing would match and the guard below would return early.
             Dim ns As XNamespace = XNamespace.Get("")
             Dim name As XName = ns.GetName("whmcsapi")
-            Dim name_Clients As XName = ns.GetName("client")
+            Dim name_Client As XName = ns.GetName("client")
             Dim name_Id As XName = ns.GetName("id")
             Dim name_UserId As XName = ns.GetName("userid")
             Dim name_FirstName As XName = ns.GetName("firstname")
@@ -474,12 +474,12 @@ Namespace WHMCS.Data
             ' Indexing the sequence with (0) returns Nothing instead of throwing when there is no
             ' client element. If there is no client, or it has no children, every property keeps
             ' its default.
-            If Me._xDoc.Elements(name).Elements(name_Clients)(0) Is Nothing OrElse Me._xDoc.Elements(name).Elements(name_Clients)(0).Elements.Count < 1 Then
+            If Me._xDoc.Elements(name).Elements(name_Client)(0) Is Nothing OrElse Me._xDoc.Elements(name).Elements(name_Client)(0).Elements.Count < 1 Then
                 Return
             End If
             ' Each pass overwrites every property. When more than one client element is present,
             ' the values that remain come from the last one.
-            For Each Item As XElement In Me._xDoc.Elements(name).Elements(name_Clients)
+            For Each Item As XElement In Me._xDoc.Elements(name).Elements(name_Client)
                 ' Descendants searches at any depth, and Value takes the first match in document
                 ' order. A missing element gives Nothing, so the ToString call throws
                 ' NullReferenceException. CInt throws on empty or non-numeric text and rounds
