@@ -60,7 +60,6 @@ Public Class API
         ' Get the request stream.   
         Dim dataStream As Stream = request.GetRequestStream()
         ' Create POST data and convert it to a byte array.   
-        Dim byteArray As Byte() = Nothing
 
 
         ' Each field is written with a leading "&", so the body starts with "&username=". The
@@ -116,7 +115,7 @@ Public Class API
 
 
         For Each b In bytesToHash
-            sb.Append(b.ToString("x2").ToLower())
+            sb.Append(b.ToString("x2"))
         Next
 
         MD5 = sb.ToString()
@@ -128,17 +127,9 @@ Public Class API
     Public Shared Function GetProperties(pObject As [Object]) As Hashtable
         Dim MyHashTable As New Hashtable
         Dim pro As PropertyInfo
-        Dim maxlen As Integer
-        Dim padding As Integer
 
         For Each pro In pObject.[GetType]().GetProperties()
-            If pro.Name.Length > maxlen Then
-                maxlen = pro.Name.Length
-            End If
-        Next
-        For Each pro In pObject.[GetType]().GetProperties()
             Try
-                padding = maxlen - pro.Name.Length + 1
                 MyHashTable.Add(pro.Name, pro.GetValue(pObject, Nothing).ToString())
             Catch e As Exception
             End Try

@@ -10,7 +10,7 @@ Public Class APIBaseType
     Private Sub Init()
         ' This runs after the property initializers, so a subclass named AddOrder posts
         ' action=addorder.
-        Action = Me.GetType().Name.ToString.ToLower
+        Action = Me.GetType().Name.ToLower
     End Sub
 
 End Class

@@ -22,7 +22,7 @@ Namespace WHMCS
         Private Sub Init()
             ' Uses the runtime type, so this class gets "domainwhois" and a subclass would get its
             ' own lowercased name.
-            Me.Action = Me.GetType().Name.ToString.ToLower
+            Me.Action = Me.GetType().Name.ToLower
         End Sub
 
         Public Sub New()
