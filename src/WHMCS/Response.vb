@@ -409,7 +409,7 @@ Public Class Response
 
 #End Region
 
-#Region " UTILITIES jjj "
+#Region " UTILITIES "
     ''' <summary>
     ''' Utilities voor verschillende acties
     ''' </summary>
